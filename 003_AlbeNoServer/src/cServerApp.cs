@@ -320,10 +320,10 @@ namespace AlbeNo.Server
 
 			string vers_appl = "", vers_serv = "", vers_core = "";
 
-			// Three different identities: the core library, the file at the process executable
-			// path, and the entry assembly.
+			// Three different identities: the core library, the server library, and the entry
+			// assembly.
 			core = AlbeNo.Core.AssInfo.ThisAssembly.GetName();
-			server = AssemblyName.GetAssemblyName( Application.ExecutablePath );
+			server = AssInfo.ThisAssembly.GetName();
 			application = Assembly.GetEntryAssembly().GetName();
 
 			vers_appl = application.Name + " \t\t" + application.Version.ToString( 4 );

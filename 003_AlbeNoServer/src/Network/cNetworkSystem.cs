@@ -122,6 +122,7 @@ namespace AlbeNo.Server.Network
                         ParentServer.LoggingSystem.CreateReference(), 
                         ELogEntryType.GenericNotification));
 
+                    tcPlayerDescriptor.Socket.Close();
                     ActiveDescriptors.RemoveAt(iAryIndex);
                 }
 			}

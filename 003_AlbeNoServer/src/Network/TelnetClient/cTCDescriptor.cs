@@ -64,9 +64,15 @@ namespace AlbeNo.Server.Network.TelnetClient
             get { return pSckt; }
         }
 
+        /// <summary>
+        /// Set once the client is seen to have closed its connection, which the socket itself
+        /// does not report until a send fails.
+        /// </summary>
+        private bool pClosed;
+
         public bool Connected
         {
-            get { return pSckt.Connected; }
+            get { return !pClosed && pSckt.Connected; }
         }
 
         private void ImmediateWrite(cPlainTextBuilder FT)
@@ -92,6 +98,51 @@ namespace AlbeNo.Server.Network.TelnetClient
             cTelnetRequestPackage trp = new cTelnetRequestPackage(
                 new cPlainTextBuilder(vText));
             TRPStack.Push(trp);
+        }
+
+        /// <summary>
+        /// Sends the top of TRPStack when no package is current. A package that needs no response
+        /// is done once written, so the next one goes out in the same pulse; one that needs a
+        /// response stays current until PulseInput answers it.
+        /// </summary>
+        public void PulseOutput()
+        {
+            try
+            {
+                while (pCurrentTRP == null && TRPStack.Count > 0)
+                {
+                    pCurrentTRP = (cTelnetRequestPackage)TRPStack.Pop();
+                    ImmediateWrite(pCurrentTRP.Msg);
+                    pCurrentTRP.OutputSent = true;
+                    if (!pCurrentTRP.RequiresResponse) pCurrentTRP = null;
+                }
+            }
+            catch (SocketException) { pClosed = true; }
+        }
+
+        /// <summary>
+        /// Hands one whole input line to the current package's handler, which dequeues it; a line
+        /// that nothing awaits is absorbed. A readable socket with nothing to read has been closed.
+        /// </summary>
+        public void PulseInput()
+        {
+            try
+            {
+                if (pSckt.Poll(0, SelectMode.SelectRead) && pSckt.Available == 0) { pClosed = true; return; }
+                UpdateInputQueue();
+            }
+            catch (SocketException) { pClosed = true; return; }
+
+            if (pInputQueue.Count == 0) return;
+
+            cTelnetRequestPackage trp = pCurrentTRP;
+            if (trp != null && trp.RequiresResponse)
+            {
+                pCurrentTRP = null;
+                trp.RH(this);
+            }
+            else
+                ResponseHandlers.Misc.AbsorbInput(this);
         }
 
         public void UpdateInputQueue()
@@ -130,7 +181,11 @@ namespace AlbeNo.Server.Network.TelnetClient
                     if (pPreInputQueue[j] == '\n')
                         pPreInputQueue = pPreInputQueue.Remove(j + 1, 1);
                     else
+                    {
                         pPreInputQueue = pPreInputQueue.Remove(j, 2);
+                        // the character before the removed pair now faces what followed it
+                        if (j > 0) j--;
+                    }
 
                     k = pPreInputQueue.Length - 1;
                     // The index steps back after a removal, so consecutive backspaces are each
@@ -170,6 +225,8 @@ namespace AlbeNo.Server.Network.TelnetClient
         public cTCDescriptor(Socket vSckt, IServerApp vParentServer)
         {
             pSckt = vSckt;
+            pRemoteEndPoint = (System.Net.IPEndPoint)vSckt.RemoteEndPoint;
+            pLocalEndPoint = (System.Net.IPEndPoint)vSckt.LocalEndPoint;
             pInputQueue = new Queue();
             TRPStack = new Stack();
             pPreInputQueue = "";
@@ -184,14 +241,20 @@ namespace AlbeNo.Server.Network.TelnetClient
             get { return pParentServer; }
         }
 
+        /// <summary>
+        /// Kept from the connection's start: a socket whose send failed no longer reports them.
+        /// </summary>
+        private System.Net.IPEndPoint pRemoteEndPoint;
+        private System.Net.IPEndPoint pLocalEndPoint;
+
         public System.Net.IPEndPoint RemoteEndPoint
         {
-            get { return (System.Net.IPEndPoint)Socket.RemoteEndPoint; }
+            get { return pRemoteEndPoint; }
         }
 
         public System.Net.IPEndPoint LocalEndPoint
         {
-            get { return (System.Net.IPEndPoint)Socket.LocalEndPoint; }
+            get { return pLocalEndPoint; }
         }
     }
 }

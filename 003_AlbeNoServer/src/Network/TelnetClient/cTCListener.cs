@@ -4,7 +4,6 @@ using AlbeNo.Server.Logging.LogEntryTypes;
 
 namespace AlbeNo.Server.Network.TelnetClient
 {
-    public enum TelnetClientListenerStatus { Started = 0, Stopped }
     /// <summary>
     /// Summary description for cTCListener.
     /// </summary>

@@ -29,6 +29,16 @@ namespace AlbeNo.Server.Network.TelnetClient
             pRequiresResponse = false;
         }
 
+        /// <summary>
+        /// A package whose reply goes to vResponseHandler, so it awaits a response.
+        /// </summary>
+        public cTelnetRequestPackage(ISingleFormattedText vMessage, TCResponseHandler vResponseHandler)
+        {
+            pMessage = vMessage;
+            pResponseHandler = vResponseHandler;
+            pRequiresResponse = true;
+        }
+
         public bool OutputSent
         {
             get { return pOutputSent; }

@@ -1,0 +1,33 @@
+using System.Collections.Generic;
+using AlbeNo.Core.MUD.Entities.Common;
+
+namespace AlbeNo.Core.MUD.Entities.PC
+{
+	/// <summary>
+	/// A player's character
+	/// </summary>
+	public class cPlayerCharacter : ICharacter
+	{
+		private string pvName = "";
+
+		public string Name { get { return pvName; } }
+		public void SetName( string vName ) { pvName = vName; }
+
+		public string Password { get; set; }
+
+		public int baseStr { get; set; }
+		public int baseInt { get; set; }
+		public int baseWis { get; set; }
+		public int baseDex { get; set; }
+		public int baseCon { get; set; }
+		public int baseCha { get; set; }
+		public int baseLck { get; set; }
+	}
+
+	/// <summary>
+	/// A list of player characters
+	/// </summary>
+	public class cPlayerCharacterList : List<cPlayerCharacter>
+	{
+	}
+}

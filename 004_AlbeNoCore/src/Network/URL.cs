@@ -1,0 +1,9 @@
+namespace AlbeNo.Core.Network
+{
+	/// <summary>
+	/// A network address; only named so far.
+	/// </summary>
+	public class URL
+	{
+	}
+}
