@@ -73,9 +73,13 @@ Public Class TabPageXP
             Dim dvi As New DLLVERSIONINFO()
             ' DllGetVersion needs cbSize set to the structure size before the call.
             dvi.cbSize = Marshal.SizeOf(dvi)
-            DllGetVersion(dvi)
             ' Themed drawing needs common controls version 6 and an application theme; lacking
-            ' either gives False.
+            ' either gives False, and so does lacking common controls altogether.
+            Try
+                DllGetVersion(dvi)
+            Catch ex As DllNotFoundException
+                Return False
+            End Try
             If dvi.dwMajorVersion >= 6 Then
                 If IsAppThemed() Then
                     TrueXP = True

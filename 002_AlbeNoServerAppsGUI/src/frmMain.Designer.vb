@@ -311,10 +311,12 @@ Partial Class frmMain
         '
         'mnuLog_Save
         '
+        Me.mnuLog_Save.Enabled = False
         Me.mnuLog_Save.Text = "&Save..."
         '
         'mnuLog_Clear
         '
+        Me.mnuLog_Clear.Enabled = False
         Me.mnuLog_Clear.Text = "&Clear"
         '
         'tlbrServer

@@ -70,16 +70,20 @@ Public Class frmMain
                                            ByVal vCurrentStatus As eServerAppStatus) _
                                            Handles pvServerApp.OnStatusChange
 
+        ' ** The server thread raises this too: the window's controls are then updated on their
+        '    own thread, while the server waits
+        If InvokeRequired Then Invoke(New AppStatusChangeHandler(AddressOf ServerApp_OnStatusChange), vServerApp, vOldStatus, vCurrentStatus) : Exit Sub
+
         ' ** Disable or enable certain items given the new status
         Select Case vCurrentStatus
-            ' During __Startup only Start is enabled. Preinit, Stopping and Unknown disable all
-            ' three server commands.
-            Case eServerAppStatus.__Startup
+            ' While Initialized (a fresh server object) only Start is enabled. Uninitialized,
+            ' Stopping and Disposed disable all three server commands.
+            Case eServerAppStatus.Initialized
                 ' ** It is in its starting routine.  Permit the start menu and tool icon
                 mnuServer_Start.Enabled = True
                 mnuServer_Pause.Enabled = False
                 mnuServer_Stop.Enabled = False
-            Case eServerAppStatus.Preinit
+            Case eServerAppStatus.Uninitialized
                 mnuServer_Start.Enabled = False
                 mnuServer_Pause.Enabled = False
                 mnuServer_Stop.Enabled = False
@@ -99,7 +103,7 @@ Public Class frmMain
                 mnuServer_Start.Enabled = True
                 mnuServer_Pause.Enabled = False
                 mnuServer_Stop.Enabled = False
-            Case eServerAppStatus.Unknown
+            Case eServerAppStatus.Disposed
                 mnuServer_Start.Enabled = False
                 mnuServer_Pause.Enabled = False
                 mnuServer_Stop.Enabled = False
@@ -127,12 +131,12 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Stop is skipped when the server is already Stopped or Unknown. Any other state, including
+    ''' Stop is skipped when the server is already Stopped or Disposed. Any other state, including
     ''' Paused and Stopping, gets a Stop call on close.
     ''' </summary>
     Private Sub frmMain_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
         ' ** Upon closing of this form, we should ensure that the server is shut down.
-        If pvServerApp.ServerStatus = eServerAppStatus.Stopped Or pvServerApp.ServerStatus = eServerAppStatus.Unknown Then
+        If pvServerApp.ServerStatus = eServerAppStatus.Stopped Or pvServerApp.ServerStatus = eServerAppStatus.Disposed Then
 
         Else
             pvServerApp.Stop()
@@ -210,6 +214,7 @@ Public Class frmMain
 
     Public Sub SubsystemManager_OnSubsystemStatusChange(ByVal sender As Object, _
      ByVal e As System.EventArgs)
+        If InvokeRequired Then Invoke(New EventHandler(AddressOf SubsystemManager_OnSubsystemStatusChange), sender, e) : Exit Sub
 
         ' ** This is called when SOMETHING internal to a subsystem has changed
         '    (shutdown nominally is an example)
@@ -245,6 +250,7 @@ Public Class frmMain
 
     Public Sub SubsystemManager_OnSubsystemLoad(ByVal sender As Object, _
     ByVal e As System.EventArgs)
+        If InvokeRequired Then Invoke(New EventHandler(AddressOf SubsystemManager_OnSubsystemLoad), sender, e) : Exit Sub
         ' ** This is called when a subsystem has been physically loaded
         UpdateSubsystemLVI(CType(sender, cSubsystemReference))
         UpdateSubsystemPanel()
@@ -256,6 +262,7 @@ Public Class frmMain
 
     Public Sub SubsystemManager_OnSubsystemUnload(ByVal sender As Object, _
     ByVal e As System.EventArgs)
+        If InvokeRequired Then Invoke(New EventHandler(AddressOf SubsystemManager_OnSubsystemUnload), sender, e) : Exit Sub
         ' ** This is called when a subsystem has been physically unloaded
         UpdateSubsystemLVI(CType(sender, cSubsystemReference))
         UpdateSubsystemPanel()

@@ -395,11 +395,11 @@ namespace AlbeNo.Server
 			cSubsystemManager.UnloadSubsystems( pvSubsystemManager.LoadedSubsystems );
 
 			pvKillNow = false;
-			// pmThreadStop waits on this flag, so it must be cleared only after the subsystems are
-			// unloaded.
-			pvIsAlive = false;
-
 			pmChangeAppStatusTo( eServerAppStatus.Stopped );
+
+			// pmThreadStop waits on this flag, so it must be cleared only after the subsystems are
+			// unloaded and the last status change has been handled.
+			pvIsAlive = false;
 		}
 		#endregion
 

@@ -1,3 +1,4 @@
+using System;
 using System.Collections;
 using System.Windows.Forms;
 
@@ -13,6 +14,9 @@ namespace AlbeNo.Server.Logging
         public cTextBoxLogger(TextBox vTextBox)
         {
             pTextBox=vTextBox;
+            // The handle is made now, on the text box's own thread: until it exists the text box
+            // cannot tell that another thread's writes need Invoke.
+            if (pTextBox != null) { System.IntPtr handle = pTextBox.Handle; }
         }
 
         void IPlainTextLogger.Write(string vLogString)
@@ -20,6 +24,8 @@ namespace AlbeNo.Server.Logging
             // A logger whose text box is gone or was never supplied silently drops output.
             if( (pTextBox != null) && (pTextBox.IsDisposed == false))
             {
+                // Another thread's text is written on the text box's own thread, while it waits.
+                if (pTextBox.InvokeRequired) { pTextBox.Invoke(new Action<string>(((IPlainTextLogger)this).Write), vLogString); return; }
                 pTextBox.Text = pTextBox.Text + vLogString;
             }
         }
@@ -28,6 +34,7 @@ namespace AlbeNo.Server.Logging
         {
             if( (pTextBox == null) || pTextBox.IsDisposed)
                 return;
+            if (pTextBox.InvokeRequired) { pTextBox.Invoke(new Action<string>(((IPlainTextLogger)this).WriteLine), vLogString); return; }
             // The whole Lines array is copied and reassigned on each line, so cost grows with the
             // length of the log.
             ArrayList o=new ArrayList();
