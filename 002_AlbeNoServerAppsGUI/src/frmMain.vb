@@ -169,6 +169,8 @@ Public Class frmMain
 
     Private Sub mnuServer_Pause_Activate(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuServer_Pause.Activate
 
+        ' ** Pause the server
+        pvServerApp.Pause()
     End Sub
 
     Private Sub mnuServer_Start_Activate(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuServer_Start.Activate

@@ -136,6 +136,11 @@ namespace AlbeNo.Server
 		/// Stops the execution of the Server Application instance
 		/// </summary>
 		void Stop();
+
+		/// <summary>
+		/// Suspends the execution of the Server Application instance until Start resumes it
+		/// </summary>
+		void Pause();
 	}
 
 	/// <summary>
@@ -296,6 +301,8 @@ namespace AlbeNo.Server
 
 			LoggingSystem.WriteLogEntry( new SystemLogEntry( "Attempting to kill AlbeNo Server application thread...", DateTime.Now, this, MethodInfo.GetCurrentMethod(), ELogEntryType.StatusUpdate ) );
 			pvKillNow = true;
+			// A paused thread has to run again to see the flag and shut down.
+			if ( pvMainThread.ThreadState == ThreadState.Suspended ) pvMainThread.Resume();
 
 			do { Application.DoEvents(); }
 			while ( pvIsAlive );
@@ -303,6 +310,18 @@ namespace AlbeNo.Server
 			pvKillNow = false;
 
 			pmChangeAppStatusTo( eServerAppStatus.Stopped );
+		}
+		/// <summary>
+		/// Suspends the main thread between or inside pulses, so no subsystem is pulsed until
+		/// pmThreadStart resumes it.
+		/// </summary>
+		private void pmThreadPause()
+		{
+			LoggingSystem.WriteLogEntry( new cTextLineEntry( "" ) );
+			LoggingSystem.WriteLogEntry( new SystemLogEntry( "AlbeNo Server application thread PAUSING", DateTime.Now, this, MethodInfo.GetCurrentMethod(), ELogEntryType.StatusUpdate ) );
+			LoggingSystem.WriteLogEntry( new cTextLineEntry( "" ) );
+			pmChangeAppStatusTo( eServerAppStatus.Paused );
+			pvMainThread.Suspend();
 		}
 		private void pmUnthreadedRun() { pmMain(); }
 		/// <summary>
@@ -456,11 +475,12 @@ namespace AlbeNo.Server
 		}
 
 		/// <summary>
-		/// Start is honoured only from Stopped or Initialized, and Stop only while Running; all
-		/// other calls are ignored.
+		/// Start is honoured only from Stopped, Initialized or Paused, Stop only while Running or
+		/// Paused, and Pause only while Running; all other calls are ignored.
 		/// </summary>
-		void IThreadedServerApp.Start() { if ( pvServerStatus == eServerAppStatus.Stopped || pvServerStatus == eServerAppStatus.Initialized ) pmThreadStart(); }
-		void IThreadedServerApp.Stop() { if ( pvServerStatus == eServerAppStatus.Running ) pmThreadStop(); }
+		void IThreadedServerApp.Start() { if ( pvServerStatus == eServerAppStatus.Stopped || pvServerStatus == eServerAppStatus.Initialized || pvServerStatus == eServerAppStatus.Paused ) pmThreadStart(); }
+		void IThreadedServerApp.Stop() { if ( pvServerStatus == eServerAppStatus.Running || pvServerStatus == eServerAppStatus.Paused ) pmThreadStop(); }
+		void IThreadedServerApp.Pause() { if ( pvServerStatus == eServerAppStatus.Running ) pmThreadPause(); }
 
 		/// <summary>
 		/// Blocks the caller for the whole life of the server.
