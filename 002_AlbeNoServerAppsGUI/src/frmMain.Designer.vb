@@ -47,6 +47,11 @@ Partial Class frmMain
     Friend WithEvents clmnSubsystemSourceType As System.Windows.Forms.ColumnHeader
     Friend WithEvents clmnSubsystemSourceLocation As System.Windows.Forms.ColumnHeader
     Friend WithEvents tmrSubsystemPanelUpdate As System.Windows.Forms.Timer
+    Friend WithEvents btnSubsystemLoad As System.Windows.Forms.Button
+    Friend WithEvents btnSubsystemUnload As System.Windows.Forms.Button
+    Friend WithEvents btnSubsystemInitialize As System.Windows.Forms.Button
+    Friend WithEvents btnSubsystemStart As System.Windows.Forms.Button
+    Friend WithEvents btnSubsystemStop As System.Windows.Forms.Button
 
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  
@@ -87,6 +92,11 @@ Partial Class frmMain
         Me.BtnItm_Stop = New TD.SandBar.ButtonItem
         Me.LogSaveDlg = New System.Windows.Forms.SaveFileDialog
         Me.tmrSubsystemPanelUpdate = New System.Windows.Forms.Timer(Me.components)
+        Me.btnSubsystemLoad = New System.Windows.Forms.Button
+        Me.btnSubsystemUnload = New System.Windows.Forms.Button
+        Me.btnSubsystemInitialize = New System.Windows.Forms.Button
+        Me.btnSubsystemStart = New System.Windows.Forms.Button
+        Me.btnSubsystemStop = New System.Windows.Forms.Button
         Me.tabMainTabList.SuspendLayout()
         Me.tabStatus.SuspendLayout()
         Me.tabLog.SuspendLayout()
@@ -182,6 +192,11 @@ Partial Class frmMain
         'tabSubsystems
         '
         Me.tabSubsystems.Controls.Add(Me.lstSubsystems)
+        Me.tabSubsystems.Controls.Add(Me.btnSubsystemLoad)
+        Me.tabSubsystems.Controls.Add(Me.btnSubsystemUnload)
+        Me.tabSubsystems.Controls.Add(Me.btnSubsystemInitialize)
+        Me.tabSubsystems.Controls.Add(Me.btnSubsystemStart)
+        Me.tabSubsystems.Controls.Add(Me.btnSubsystemStop)
         Me.tabSubsystems.Location = New System.Drawing.Point(4, 22)
         Me.tabSubsystems.Name = "tabSubsystems"
         Me.tabSubsystems.Size = New System.Drawing.Size(600, 337)
@@ -199,9 +214,54 @@ Partial Class frmMain
         Me.lstSubsystems.Location = New System.Drawing.Point(0, 8)
         Me.lstSubsystems.MultiSelect = False
         Me.lstSubsystems.Name = "lstSubsystems"
-        Me.lstSubsystems.Size = New System.Drawing.Size(600, 328)
+        Me.lstSubsystems.Size = New System.Drawing.Size(600, 296)
         Me.lstSubsystems.TabIndex = 7
         Me.lstSubsystems.View = System.Windows.Forms.View.Details
+        '
+        'btnSubsystemLoad
+        '
+        Me.btnSubsystemLoad.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.btnSubsystemLoad.Location = New System.Drawing.Point(8, 308)
+        Me.btnSubsystemLoad.Name = "btnSubsystemLoad"
+        Me.btnSubsystemLoad.Size = New System.Drawing.Size(75, 24)
+        Me.btnSubsystemLoad.TabIndex = 8
+        Me.btnSubsystemLoad.Text = "Load"
+        '
+        'btnSubsystemUnload
+        '
+        Me.btnSubsystemUnload.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.btnSubsystemUnload.Location = New System.Drawing.Point(88, 308)
+        Me.btnSubsystemUnload.Name = "btnSubsystemUnload"
+        Me.btnSubsystemUnload.Size = New System.Drawing.Size(75, 24)
+        Me.btnSubsystemUnload.TabIndex = 9
+        Me.btnSubsystemUnload.Text = "Unload"
+        '
+        'btnSubsystemInitialize
+        '
+        Me.btnSubsystemInitialize.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.btnSubsystemInitialize.Location = New System.Drawing.Point(168, 308)
+        Me.btnSubsystemInitialize.Name = "btnSubsystemInitialize"
+        Me.btnSubsystemInitialize.Size = New System.Drawing.Size(75, 24)
+        Me.btnSubsystemInitialize.TabIndex = 10
+        Me.btnSubsystemInitialize.Text = "Initialize"
+        '
+        'btnSubsystemStart
+        '
+        Me.btnSubsystemStart.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.btnSubsystemStart.Location = New System.Drawing.Point(248, 308)
+        Me.btnSubsystemStart.Name = "btnSubsystemStart"
+        Me.btnSubsystemStart.Size = New System.Drawing.Size(75, 24)
+        Me.btnSubsystemStart.TabIndex = 11
+        Me.btnSubsystemStart.Text = "Start"
+        '
+        'btnSubsystemStop
+        '
+        Me.btnSubsystemStop.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.btnSubsystemStop.Location = New System.Drawing.Point(328, 308)
+        Me.btnSubsystemStop.Name = "btnSubsystemStop"
+        Me.btnSubsystemStop.Size = New System.Drawing.Size(75, 24)
+        Me.btnSubsystemStop.TabIndex = 12
+        Me.btnSubsystemStop.Text = "Stop"
         '
         'clmnSubsystemName
         '

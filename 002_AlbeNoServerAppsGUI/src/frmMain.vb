@@ -392,7 +392,7 @@ Public Class frmMain
 #Region "Subsystem Control Buttons"
 
     ' ** These commands dictate connection to subsystem buttons
-    Private Sub btnSubsystemLoad_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnSubsystemLoad_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSubsystemLoad.Click
         ' ** Ensure a subsystem is selected
         If CurSelectedSubsystem Is Nothing Then Exit Sub
 
@@ -403,7 +403,7 @@ Public Class frmMain
         CurSelectedSubsystem.Load()
     End Sub
 
-    Private Sub btnSubsystemUnload_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnSubsystemUnload_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSubsystemUnload.Click
         ' ** Ensure a subsystem is selected
         If CurSelectedSubsystem Is Nothing Then Exit Sub
 
@@ -411,7 +411,7 @@ Public Class frmMain
         CurSelectedSubsystem.Unload()
     End Sub
 
-    Private Sub btnSubsystemStart_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnSubsystemStart_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSubsystemStart.Click
         ' ** Ensure a subsystem is selected
         If CurSelectedSubsystem Is Nothing Then Exit Sub
 
@@ -422,7 +422,7 @@ Public Class frmMain
         CurSelectedSubsystem.Subsystem.Start()
     End Sub
 
-    Private Sub btnSubsystemStop_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnSubsystemStop_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSubsystemStop.Click
         ' ** Ensure a subsystem is selected
         If CurSelectedSubsystem Is Nothing Then Exit Sub
 
@@ -433,7 +433,7 @@ Public Class frmMain
         CurSelectedSubsystem.Subsystem.Stop()
     End Sub
 
-    Private Sub btnSubsystemInitialize_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnSubsystemInitialize_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSubsystemInitialize.Click
         ' ** Ensure a subsystem is selected
         If CurSelectedSubsystem Is Nothing Then Exit Sub
 

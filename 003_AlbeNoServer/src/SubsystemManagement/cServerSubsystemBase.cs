@@ -226,8 +226,9 @@ namespace AlbeNo.Server.SubsystemManagement
             if (pvStatus == eServerSubsystemStatus.Stopping || pvStatus == eServerSubsystemStatus.Stopped) return;
 
             // Dependents are stopped before this subsystem so nothing keeps running on top of a
-            // stopped dependency.
-            cSubsystemManager.StopSubsystems(((IServerSubsystem)this).SubsystemDependents);
+            // stopped dependency; one already disposed with an unloaded dependency has nothing
+            // left to stop.
+            cSubsystemManager.StopSubsystems(cSubsystemManager.SubsystemsWithoutStatus(((IServerSubsystem)this).SubsystemDependents, eServerSubsystemStatus.Disposed));
 
             pmRegisterStatusChange(eServerSubsystemStatus.Stopping);
             this.pmStop();
