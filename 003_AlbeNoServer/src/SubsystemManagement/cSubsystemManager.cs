@@ -69,10 +69,10 @@ namespace AlbeNo.Server.SubsystemManagement
 
 		    // Load them all and instanciate:
 
-		    for(int i = 0; i < aSSL.SubKeyCount; i++){
+		    for(int i = 0; i < aSSL.ValueCount; i++){
 				string sub_key_name;
 
-			    sub_key_name = aSSL.GetSubKeyNames()[i];
+			    sub_key_name = aSSL.GetValueNames()[i];
 
 			    // Each value under List is the source string for the subsystem whose name is the
 			    // value name.

@@ -232,7 +232,15 @@ namespace AlbeNo.Server.SubsystemManagement
 		/// <returns>The text representing the state of the cSubsystemSource instance</returns>
 		public string ToString()
 		{
-			return "";
+			// One line of fields split by '|': the type and the name, then for a script its
+			// language, and for a script or an assembly its file and class name.
+			// e.g. "ScriptFile|EchoSystem|CSharp|/srv/Echo.cs|Echo.EchoSystem"
+			switch ( pvSrcType )
+			{
+				case eSubsystemSourceType.ScriptFile: return string.Join( "|", pvSrcType, pvSubsystemName, pvScriptLanguage, pvSourceFile, pvClassName );
+				case eSubsystemSourceType.AssemblyFile: return string.Join( "|", pvSrcType, pvSubsystemName, pvSourceFile, pvClassName );
+				default: return pvSrcType + "|" + pvSubsystemName;
+			}
 		}
 
 		/// <summary>
@@ -242,7 +250,15 @@ namespace AlbeNo.Server.SubsystemManagement
 		/// <returns>The generated cSubsystemSource instance</returns>
 		public static cSubsystemSource FromString( string vSourceInfo )
 		{
-			return null;
+			string[] f = vSourceInfo.Split( '|' );
+
+			switch ( (eSubsystemSourceType)Enum.Parse( typeof( eSubsystemSourceType ), f[ 0 ] ) )
+			{
+				case eSubsystemSourceType.ScriptFile: return FromScriptFile( f[ 1 ], (eScriptingLanguages)Enum.Parse( typeof( eScriptingLanguages ), f[ 2 ] ), f[ 3 ], f[ 4 ] );
+				case eSubsystemSourceType.AssemblyFile: return FromAssemblyFile( f[ 1 ], eScriptingLanguages.CSharp, f[ 2 ], f[ 3 ] );
+				case eSubsystemSourceType.Hardcoded: return FromHardCoding( f[ 1 ] );
+				default: return FromUnknownSource( f[ 1 ] );
+			}
 		}
 
 		#endregion

@@ -42,7 +42,6 @@ namespace AlbeNo.Core.Dynamics.Scripting
 				{
 					CompilerParameters options = new CompilerParameters();
 					options.GenerateInMemory = true;
-					options.ReferencedAssemblies.Add( "System.dll" );
 					foreach ( string name in ReferencedAssemblies ) options.ReferencedAssemblies.Add( Assembly.Load( name ).Location );
 
 					pvCompileResults = new CSharpCodeProvider().CompileAssemblyFromSource( options, pvSource );
