@@ -1,6 +1,7 @@
 using System;
 using System.Collections;
 using System.IO;
+using System.Xml.Serialization;
 using AlbeNo.Server.Network.TelnetClient;
 using AlbeNo.Server.SubsystemManagement;
 
@@ -77,7 +78,7 @@ namespace AlbeNo.Server.Player
 				// the set folder does not exist on disk; the setter stores any value without
 				// checking it.
 				if (this.pWorkingPath == "" || Directory.Exists(this.pWorkingPath) == false) // use server working-path if the player-system working path doesn't exist                        
-					return this.ParentServer.WorkingPath + "Players\\"; // append \Players to the server path
+					return this.ParentServer.WorkingPath + "Players" + Path.DirectorySeparatorChar; // append \Players to the server path
 				
 				
 				return this.pWorkingPath;
@@ -153,7 +154,20 @@ namespace AlbeNo.Server.Player
 
 		public bool PfileExists(string vPlayerName)
 		{
-            return false;
+            return File.Exists(this.GeneratePfileName(vPlayerName, true));
+		}
+
+		/// <summary>
+		/// The loaded player of that name, else the one its player file holds.
+		/// </summary>
+		public Core.MUD.Entities.PC.cPlayerCharacter GetPlayer(string vPlayerName)
+		{
+			Core.MUD.Entities.PC.cPlayerCharacter pLoaded = this.pLoadedPlayers.Find(N => N.Name.Trim().ToLower() == vPlayerName.Trim().ToLower());
+			if (pLoaded != null)
+				return pLoaded;
+
+			using (FileStream pPfile = File.OpenRead(this.GeneratePfileName(vPlayerName, true)))
+				return (Core.MUD.Entities.PC.cPlayerCharacter)new XmlSerializer(typeof(Core.MUD.Entities.PC.cPlayerCharacter)).Deserialize(pPfile);
 		}
 
 		/// <summary>

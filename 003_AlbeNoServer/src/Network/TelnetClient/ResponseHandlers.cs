@@ -20,6 +20,7 @@ namespace AlbeNo.Server.Network.TelnetClient
 
 				if(bExists)
                 {
+                    d.Character = d.ParentServer.PlayerSystem.GetPlayer(svInput);
                     d.TRPStack.Push(RequestPackages.Logon.GetPassword);
                 }
 				else
@@ -34,9 +35,18 @@ namespace AlbeNo.Server.Network.TelnetClient
 				}
 			}
 
+			/// <summary>
+			/// The right password logs the descriptor's player on; a wrong one asks again.
+			/// </summary>
 			public static void ProcessPassword(cTCDescriptor d)
 			{
 				string svInput = (string) d.InputQueue.Dequeue();
+				AlbeNo.Core.MUD.Entities.PC.cPlayerCharacter player = (AlbeNo.Core.MUD.Entities.PC.cPlayerCharacter) d.Character;
+
+				if (player.Password.Trim() != svInput.Trim())
+					d.TRPStack.Push(RequestPackages.Logon.GetPassword);
+				else if (!d.ParentServer.PlayerSystem.PlayerIsLoaded(player.Name))
+					d.ParentServer.PlayerSystem.LoadedPlayers.Add(player);
             }
 		}
 

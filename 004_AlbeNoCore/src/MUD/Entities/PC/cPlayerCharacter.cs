@@ -4,13 +4,13 @@ using AlbeNo.Core.MUD.Entities.Common;
 namespace AlbeNo.Core.MUD.Entities.PC
 {
 	/// <summary>
-	/// A player's character
+	/// A player's character. Its public fields are what a player file holds, as XML.
 	/// </summary>
 	public class cPlayerCharacter : ICharacter
 	{
 		private string pvName = "";
 
-		public string Name { get { return pvName; } }
+		public string Name { get { return pvName; } set { pvName = value; } }
 		public void SetName( string vName ) { pvName = vName; }
 
 		public string Password { get; set; }
