@@ -1,4 +1,5 @@
 using System.IO;
+using System.Linq;
 using AlbeNo.Server.Player;
 using Xunit;
 
@@ -29,7 +30,9 @@ namespace AlbeNo.Server.Tests
 					c.ReadUntil("player name to begin: ");
 					c.Ask("Bob", "To verify your identity, please enter your password: ");
 					c.Send(" secret \r\n");
-					ServerHelper.WaitFor(() => s.App.PlayerSystem.PlayerIsLoaded("Bob"), "Bob to log on");
+					// The server thread adds him: wait until the list holds him whole, then ask it.
+					ServerHelper.WaitFor(() => s.App.PlayerSystem.LoadedPlayers.ToArray().Any(p => p != null && p.Name == "Bob"), "Bob to log on");
+					Assert.True(s.App.PlayerSystem.PlayerIsLoaded("Bob"));
 					Assert.Equal(12, s.App.PlayerSystem.GetPlayer("bob").baseStr);
 				}
 				File.Delete(file);

@@ -73,7 +73,7 @@ namespace AlbeNo.Server.Tests
 					Assert.Contains("AlbeNo.Core", c.ReadUntil("Please enter your player name to begin: "));
 					other.ReadUntil("player name to begin: ");
 					c.Ask("Ann", "be used to access your character:   ");
-					other.Ask("Bob", "be used to access your character:   ");
+					other.Ask("Cy", "be used to access your character:   ");
 					c.Ask("one", "to verify it: ");
 					Assert.Contains("did not match", c.Ask("two", "be used to access your character:   "));
 					c.Ask("pw", "to verify it: ");
