@@ -13,10 +13,18 @@ namespace AlbeNo.Server.Tests
 	{
 		public cServerApp App = new cServerApp();
 		private StringWriter pvLog = new StringWriter();
+		private TextWriter pvSyncLog;
 
-		public ServerHelper() { App.LoggingSystem.Loggers.Add(new cPlainTextLogger(TextWriter.Synchronized(pvLog))); }
+		public ServerHelper()
+		{
+			pvSyncLog = TextWriter.Synchronized(pvLog);
+			App.LoggingSystem.Loggers.Add(new cPlainTextLogger(pvSyncLog));
+		}
 
-		public string Log { get { lock (pvLog) return pvLog.ToString(); } }
+		/// <summary>
+		/// The synchronized writer locks itself while writing, so reading takes the same lock.
+		/// </summary>
+		public string Log { get { lock (pvSyncLog) return pvLog.ToString(); } }
 		public eServerAppStatus Status { get { return ((IServerApp)App).ServerStatus; } }
 
 		public void Start()
