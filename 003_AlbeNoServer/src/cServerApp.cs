@@ -297,12 +297,14 @@ namespace AlbeNo.Server
 		/// </summary>
 		private void pmThreadStop()
 		{
+			// A paused thread has to run again to see the flag and shut down; its ThreadState may
+			// still read SuspendRequested, so the status tells.
+			bool paused = pvServerStatus == eServerAppStatus.Paused;
 			pmChangeAppStatusTo( eServerAppStatus.Stopping );
 
 			LoggingSystem.WriteLogEntry( new SystemLogEntry( "Attempting to kill AlbeNo Server application thread...", DateTime.Now, this, MethodInfo.GetCurrentMethod(), ELogEntryType.StatusUpdate ) );
 			pvKillNow = true;
-			// A paused thread has to run again to see the flag and shut down.
-			if ( pvMainThread.ThreadState == ThreadState.Suspended ) pvMainThread.Resume();
+			if ( paused ) pvMainThread.Resume();
 
 			do { Application.DoEvents(); }
 			while ( pvIsAlive );
