@@ -57,15 +57,15 @@ Public Class TabPageXP
 
     Private Declare Function IsAppThemed Lib "uxtheme.dll" () As Boolean
 
-    Private Declare Unicode Function OpenThemeData Lib "uxtheme.dll" (ByVal hwnd As IntPtr, ByVal pszClassList As String) As Integer
+    Private Declare Unicode Function OpenThemeData Lib "uxtheme.dll" (ByVal hwnd As IntPtr, ByVal pszClassList As String) As IntPtr
 
-    Private Declare Function GetThemePartSize Lib "uxtheme.dll" (ByVal hTheme As Integer, ByVal hdc As IntPtr, ByVal iPartId As Integer, ByVal iStateId As Integer, ByRef prc As System.Drawing.Rectangle, ByVal eSize As THEMESIZE, ByRef psz As System.Drawing.Size) As Integer
+    Private Declare Function GetThemePartSize Lib "uxtheme.dll" (ByVal hTheme As IntPtr, ByVal hdc As IntPtr, ByVal iPartId As Integer, ByVal iStateId As Integer, ByRef prc As System.Drawing.Rectangle, ByVal eSize As THEMESIZE, ByRef psz As System.Drawing.Size) As Integer
 
-    Private Declare Function GetThemeColor Lib "uxtheme.dll" (ByVal hTheme As Integer, ByVal iPartId As Integer, ByVal iStateId As Integer, ByVal iPropId As Integer, ByRef pColor As Integer) As Long
+    Private Declare Function GetThemeColor Lib "uxtheme.dll" (ByVal hTheme As IntPtr, ByVal iPartId As Integer, ByVal iStateId As Integer, ByVal iPropId As Integer, ByRef pColor As Integer) As Long
 
-    Private Declare Function DrawThemeBackground Lib "uxtheme.dll" (ByVal hTheme As Integer, ByVal hdc As IntPtr, ByVal iPartId As Integer, ByVal iStateId As Integer, ByRef pRect As Rectangle, ByVal pClipRect As IntPtr) As Integer
+    Private Declare Function DrawThemeBackground Lib "uxtheme.dll" (ByVal hTheme As IntPtr, ByVal hdc As IntPtr, ByVal iPartId As Integer, ByVal iStateId As Integer, ByRef pRect As Rectangle, ByVal pClipRect As IntPtr) As Integer
 
-    Private Declare Function CloseThemeData Lib "uxtheme.dll" (ByVal htheme As Integer) As Integer
+    Private Declare Function CloseThemeData Lib "uxtheme.dll" (ByVal htheme As IntPtr) As Integer
 
     Private ReadOnly Property AppIsXPThemed() As Boolean
         Get
@@ -156,7 +156,7 @@ Public Class TabPageXP
     Private Sub TabBrush(ByVal h As Integer)
         Dim bmp As Bitmap
 
-        Dim hTh As Integer = OpenThemeData(MyBase.Handle, "TAB")
+        Dim hTh As IntPtr = OpenThemeData(MyBase.Handle, "TAB")
         Dim SZ As New Size
         GetThemePartSize(hTh, IntPtr.Zero, TABP_BODY, 0, MyBase.DisplayRectangle, THEMESIZE.TS_TRUE, SZ)
 
@@ -175,7 +175,9 @@ Public Class TabPageXP
         Gfx.ReleaseHdc(DC)
         CloseThemeData(hTh)
 
-        ' The brush tiles the bitmap, so a fill wider than the part width repeats it.
+        ' The brush tiles the bitmap, so a fill wider than the part width repeats it. The brush of
+        ' the previous paint is released first.
+        If bBrush IsNot Nothing Then bBrush.Dispose()
         bBrush = New TextureBrush(bmp)
         bmp.Dispose()
         Gfx.Dispose()
