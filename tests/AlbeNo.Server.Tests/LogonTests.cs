@@ -33,6 +33,7 @@ namespace AlbeNo.Server.Tests
 					// The server thread adds him: wait until the list holds him whole, then ask it.
 					ServerHelper.WaitFor(() => s.App.PlayerSystem.LoadedPlayers.ToArray().Any(p => p != null && p.Name == "Bob"), "Bob to log on");
 					Assert.True(s.App.PlayerSystem.PlayerIsLoaded("Bob"));
+					Assert.Empty(s.App.PlayerSystem.PlayersInCreation);
 					Assert.Equal(12, s.App.PlayerSystem.GetPlayer("bob").baseStr);
 				}
 				File.Delete(file);

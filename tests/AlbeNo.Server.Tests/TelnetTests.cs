@@ -5,6 +5,7 @@ using System.Net.Sockets;
 using System.Text;
 using System.Text.RegularExpressions;
 using System.Threading;
+using AlbeNo.Core.MUD.Entities.PC;
 using AlbeNo.Core.MUD.Text;
 using AlbeNo.Server.Network.TelnetClient;
 using Xunit;
@@ -81,6 +82,7 @@ namespace AlbeNo.Server.Tests
 					Assert.Contains("not a valid gender", c.Ask("x", "(N)euter: "));
 					string menu = c.Ask("girl", "(Stat Rolling Menu)> ");
 					Assert.Contains("*FEMALE*", menu);
+					Assert.Equal(eGender.Female, s.App.NetworkSystem.ActiveDescriptors.Cast<cTCDescriptor>().Single(d => d.CharacterInCreation?.Name == "Ann").CharacterInCreation.Gender);
 					Assert.Contains("\tAnn\n\r\t---\n\r", menu);
 
 					string rerolled = c.Ask("REROLL", "(Stat Rolling Menu)> ");

@@ -14,8 +14,8 @@ namespace AlbeNo.Server.Player
     {
 
         /// <summary>
-        /// Stays null until pmInitialize runs, so LoadedPlayers, PlayerIsLoaded and pmStop need the
-        /// subsystem initialized first.
+        /// These lists stay null until pmInitialize runs, so LoadedPlayers, PlayersInCreation,
+        /// PlayersConnected, PlayerIsLoaded and pmStop need the subsystem initialized first.
         /// </summary>
         private Core.MUD.Entities.PC.cPlayerCharacterList pLoadedPlayers;
 		private Core.MUD.Entities.PC.cPlayerCharacterList pPlayersInCreation;
@@ -40,7 +40,7 @@ namespace AlbeNo.Server.Player
 		{
 			get
 			{
-				return this.pLoadedPlayers;
+				return this.pPlayersInCreation;
 			}
 		}
 
@@ -52,7 +52,7 @@ namespace AlbeNo.Server.Player
 		{
 			get
 			{
-				return this.pLoadedPlayers;
+				return this.pPlayersConnected;
 			}
 		}
 
@@ -262,6 +262,8 @@ namespace AlbeNo.Server.Player
             this.pLoadedPlayers = new Core.MUD.Entities.PC.cPlayerCharacterList();
             // Starts with zero players loaded.
             this.pLoadedPlayers.Clear(); // start with ZERO players loaded
+            this.pPlayersInCreation = new Core.MUD.Entities.PC.cPlayerCharacterList();
+            this.pPlayersConnected = new Core.MUD.Entities.PC.cPlayerCharacterList();
 
 		   this.pmRegisterStatusChange(eServerSubsystemStatus.Initialized);
 		}

@@ -29,14 +29,17 @@ namespace AlbeNo.Server.Player.Creation.TelnetClient
 
 			if (cGenChar == 'm' || cGenChar == 'b')
 			{
+				d.CharacterInCreation.Gender = eGender.Male;
 				d.SendString(Messages.ValidGenderMsg_Male());
 			}
 			else if (cGenChar == 'f' || cGenChar == 'g')
 			{
+				d.CharacterInCreation.Gender = eGender.Female;
 				d.SendString(Messages.ValidGenderMsg_Female());
 			}
 			else if (cGenChar == 'n')
 			{
+				d.CharacterInCreation.Gender = eGender.Neuter;
 				d.SendString(Messages.ValidGenderMsg_Neuter());
 			}
 			else

@@ -4,6 +4,11 @@ using AlbeNo.Core.MUD.Entities.Common;
 namespace AlbeNo.Core.MUD.Entities.PC
 {
 	/// <summary>
+	/// The genders a player can choose at creation
+	/// </summary>
+	public enum eGender { Male, Female, Neuter }
+
+	/// <summary>
 	/// A player's character. Its public fields are what a player file holds, as XML.
 	/// </summary>
 	public class cPlayerCharacter : ICharacter
@@ -14,6 +19,7 @@ namespace AlbeNo.Core.MUD.Entities.PC
 		public void SetName( string vName ) { pvName = vName; }
 
 		public string Password { get; set; }
+		public eGender Gender { get; set; }
 
 		public int baseStr { get; set; }
 		public int baseInt { get; set; }
