@@ -308,6 +308,9 @@ namespace AlbeNo.Server
 
 			do { Application.DoEvents(); }
 			while ( pvIsAlive );
+			// pmMain has cleared the flag but its thread may still be ending; a Start right after
+			// needs it ended, to make a new one.
+			if ( pvMainThread.IsAlive ) pvMainThread.Join();
 
 			pvKillNow = false;
 
@@ -405,7 +408,8 @@ namespace AlbeNo.Server
 			while ( !pvKillNow );
 
 			// Shutdown mirrors boot: running subsystems are stopped first, then every loaded
-			// subsystem is unloaded.
+			// subsystem is unloaded but the logging system, which pmInitialize loaded, so that a
+			// later Start boots again with the same loggers.
 			pmChangeAppStatusTo( eServerAppStatus.Stopping );
 
 			LoggingSystem.WriteLogEntry( new cTextLineEntry( "" ) );
@@ -413,7 +417,7 @@ namespace AlbeNo.Server
 			LoggingSystem.WriteLogEntry( new cTextLineEntry( "" ) );
 
 			cSubsystemManager.StopSubsystems( cSubsystemManager.SubsystemsWithStatus( pvSubsystemManager.LoadedSubsystems, eServerSubsystemStatus.Running ) );
-			cSubsystemManager.UnloadSubsystems( pvSubsystemManager.LoadedSubsystems );
+			cSubsystemManager.UnloadSubsystems( Array.FindAll( pvSubsystemManager.LoadedSubsystems, SR => SR.Subsystem != LoggingSystem ) );
 
 			pvKillNow = false;
 			pmChangeAppStatusTo( eServerAppStatus.Stopped );

@@ -33,6 +33,11 @@ namespace AlbeNo.Server.Tests
 				Assert.Equal(eServerAppStatus.Stopped, s.Status);
 				Assert.Contains("AlbeNo Server SHUTTING-DOWN...", s.Log);
 				Assert.Contains("Telnet Listener on - 127.0.0.1:4000 STOPPED.", s.Log);
+
+				// Started again, it boots once more and logs to the same loggers.
+				s.Start();
+				Assert.Equal(2, s.Log.Split(new[] { "AlbeNo Server SUCCESSFULLY BOOTED." }, System.StringSplitOptions.None).Length - 1);
+				using (TcpClient client = new TcpClient("127.0.0.1", 4000)) Assert.True(client.Connected);
 			}
 		}
 
