@@ -16,13 +16,17 @@ namespace AlbeNo.Server.Tests
 	{
 		private const string ServerKey = "Software\\AlbeNo.Server";
 		private bool pvKeyExisted = Registry.LocalMachine.OpenSubKey(ServerKey) != null;
-		private RegistryKey pvList = Registry.LocalMachine.CreateSubKey(ServerKey + "\\" + AssInfo.AssemblyVersion.ToString(3) + "\\Configuration\\SubsystemManager\\List");
+		/// <summary>
+		/// Opened anew each time: Mono's registry loses changes made through a key that was open
+		/// while the server opened and closed the same key.
+		/// </summary>
+		private static RegistryKey List() { return Registry.LocalMachine.CreateSubKey(ServerKey + "\\" + AssInfo.AssemblyVersion.ToString(3) + "\\Configuration\\SubsystemManager\\List"); }
 
-		public ListedSubsystem(cSubsystemSource vSource) { pvList.SetValue(vSource.SubsystemName, vSource.ToString()); }
+		public ListedSubsystem(cSubsystemSource vSource) { using (RegistryKey list = List()) list.SetValue(vSource.SubsystemName, vSource.ToString()); }
 
 		public void Dispose()
 		{
-			pvList.DeleteValue("PulseCounterSystem");
+			using (RegistryKey list = List()) list.DeleteValue("PulseCounterSystem");
 			if (!pvKeyExisted) Registry.LocalMachine.DeleteSubKeyTree(ServerKey);
 		}
 	}
@@ -50,6 +54,12 @@ namespace AlbeNo.Server.Tests
 		public void ScriptFileSubsystemIsCompiledBootedAndPulsed()
 		{
 			BootsAndPulses(cSubsystemSource.FromScriptFile("PulseCounterSystem", eScriptingLanguages.CSharp, Script, Class));
+		}
+
+		[Fact]
+		public void AHardCodedSourceWithAHostClassMakesThatClass()
+		{
+			Assert.IsType<AlbeNo.Server.Network.cNetworkSystem>(cSubsystemSource.FromHardCoding("TelnetSystem", typeof(AlbeNo.Server.Network.cNetworkSystem)).GenerateSubsystemInstance());
 		}
 
 		[Fact]

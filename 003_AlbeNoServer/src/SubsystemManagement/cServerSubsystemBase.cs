@@ -167,9 +167,11 @@ namespace AlbeNo.Server.SubsystemManagement
             pvHost.SubsystemManager.InitializeSubsystems(((IServerSubsystem)this).SubsystemDependencies);
 
             pmRegisterStatusChange(eServerSubsystemStatus.Initializing);
-            pmInitialize();
-            // The flag is set only after pmInitialize returns; if it throws, the subsystem stays
-            // uninitialized and the other lifecycle calls return early.
+            try { pmInitialize(); }
+            catch { pmRegisterStatusChange(eServerSubsystemStatus.Uninitialized); throw; }
+            // The flag is set only after pmInitialize returns; if it throws, the subsystem goes back
+            // to Uninitialized, so Initialize can be tried again, and the other lifecycle calls
+            // return early.
             pvIsInitialized = true;
             pmRegisterStatusChange(eServerSubsystemStatus.Initialized);
         }

@@ -79,6 +79,9 @@ namespace AlbeNo.Server.SubsystemManagement
 			    this.AddSubsystem(new cSubsystemReference(sub_key_name, (string)aSSL.GetValue(sub_key_name)));
             }
 
+            foreach (RegistryKey aKey in new RegistryKey[] { aSSL, aSS, aSub4, aSub3, aSub2, aSubsystem })
+                aKey.Close();
+
             // Add in the built-in subsystems
 
             if (!this.pvSD.Contains("LoggingSystem"))
@@ -161,7 +164,7 @@ namespace AlbeNo.Server.SubsystemManagement
 
         public static bool IsSubsystemLoaded(cSubsystemReference vSubsystemRef)
         {
-            if (vSubsystemRef.Subsystem != null)
+            if (vSubsystemRef != null && vSubsystemRef.Subsystem != null)
                 return true;
             else
                 return false;
@@ -519,11 +522,12 @@ namespace AlbeNo.Server.SubsystemManagement
         }
 
         /// <summary>
-        /// A load also hooks status changes, so a reference already hooked in AddSubsystem raises
-        /// each status change twice here.
+        /// A load hooks status changes again only after unhooking them, so a reference already
+        /// hooked in AddSubsystem stays hooked once, and RemoveSubsystem unhooks it.
         /// </summary>
         protected void pehOnSubsystemLoad(object sender, EventArgs e)
         {
+            ((cSubsystemReference)sender).OnSubsystemStatusChange -= new EventHandler(this.pehOnSubsystemStatusChange);
             ((cSubsystemReference)sender).OnSubsystemStatusChange += new EventHandler(this.pehOnSubsystemStatusChange);
             if (this.OnSubsystemLoad != null)
                 this.OnSubsystemLoad(sender, e);

@@ -155,8 +155,8 @@ namespace AlbeNo.Server.SubsystemManagement
 
 
                 bool isnewdisp = false;
-                // Clearing the subsystem first unhooks the old instance's status events.
-                if (value == null && this.pvSubsystem != null)
+                // Clearing or replacing the subsystem first unhooks the old instance's status events.
+                if (value != this.pvSubsystem && this.pvSubsystem != null)
                     this.pvSubsystem.OnStatusChange -= new ServerSubsystemStatusChangeHandler(this.pmOnSubsystemStatusChange);
 
 

@@ -301,6 +301,8 @@ namespace AlbeNo.Server.SubsystemManagement
 							return new cPlayerSystem();
 
 						default:
+							// Another name is generated from the host class it was given, if any.
+							if ( pvHostClass != null ) return (IServerSubsystem)Activator.CreateInstance( pvHostClass );
 							throw new NotSupportedException( "Unable to generate subsystem instance! No subsystem by the name of \"" + pvSubsystemName + "\" is hard-coded!" );
 					}
 
@@ -316,7 +318,7 @@ namespace AlbeNo.Server.SubsystemManagement
 					// shorter than int.MaxValue bytes.
 					data = new byte[ fi.Length ];
 
-					fi.Read( data, 0, (int)fi.Length );
+					using ( fi ) fi.Read( data, 0, (int)fi.Length );
 					pvScriptContent = Library.ToString( data );
 
 					script = new cScript( pvScriptLanguage, pvScriptContent );
