@@ -4,9 +4,6 @@ using System.Threading;
 using System.Reflection;
 using System.Windows.Forms;
 
-using Library = AlbeNo.Core.MUD.Text.Library;
-using URL = AlbeNo.Core.Network.URL;
-
 using AlbeNo.Core.Dynamics.Scripting;
 
 using AlbeNo.Server.SubsystemManagement;

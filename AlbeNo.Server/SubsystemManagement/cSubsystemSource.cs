@@ -3,7 +3,6 @@ using System.IO;
 using System.Reflection;
 
 using Library = AlbeNo.Core.MUD.Text.Library;
-using URL = AlbeNo.Core.Network.URL;
 
 using AlbeNo.Core.Dynamics.Scripting;
 

@@ -19,11 +19,4 @@ namespace AlbeNo.Core.MUD.Text
 
 		public string Text { get { return pvText; } }
 	}
-
-	/// <summary>
-	/// A client's screen buffer; only named so far.
-	/// </summary>
-	public interface IScreenBuffer
-	{
-	}
 }

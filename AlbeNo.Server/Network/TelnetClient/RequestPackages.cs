@@ -1,5 +1,4 @@
 using System;
-using cScreenBuffer = AlbeNo.Core.MUD.Text.IScreenBuffer;
 
 namespace AlbeNo.Server.Network.TelnetClient
 {

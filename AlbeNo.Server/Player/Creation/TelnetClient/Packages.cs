@@ -1,4 +1,3 @@
-using cScreenBuffer = AlbeNo.Core.MUD.Text.IScreenBuffer;
 using AlbeNo.Core.MUD.Text;
 using AlbeNo.Server.Network.TelnetClient;
 
