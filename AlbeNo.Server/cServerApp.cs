@@ -258,7 +258,6 @@ namespace AlbeNo.Server
 				// new one.
 				if ( pvMainThread == null || pvMainThread.ThreadState == ThreadState.Stopped )
 				{
-					pvMainThread = null;
 					pvMainThread = new Thread( new ThreadStart( pmMain ) );
 				}
 

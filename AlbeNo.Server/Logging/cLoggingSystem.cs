@@ -69,8 +69,6 @@ namespace AlbeNo.Server.Logging
             // generic format.
             if (vLE.GetType() == typeof(SystemLogEntry))
             {
-
-                SystemLogEntry sle = (SystemLogEntry)vLE;
                 outStr = "";
                 // Date and time use the current culture's short formats, so an entry shows only to
                 // the minute.

@@ -195,18 +195,11 @@ namespace AlbeNo.Server.SubsystemManagement
 
             string SubsystemName = SF.Name;
 
-            bool Success = false;
-
-
             SF.Load(); // if this fails, just let it bubble up
 
-
-            // Success is always false here, so only a null Subsystem after loading raises the
-            // error.
-            if (SF.Subsystem == null || Success)
+            // Only a null Subsystem after loading raises the error.
+            if (SF.Subsystem == null)
                 throw new Exception("Subsystem \"" + SubsystemName + "\" was not instanciated successfully. Verify that the source is identified properly, and that any scipts are compiled successfully, and that the source contains a class supporting the IServerSubsystem interface.");
-
-            Success = false;
         }
 
 

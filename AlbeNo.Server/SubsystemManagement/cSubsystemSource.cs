@@ -172,10 +172,7 @@ namespace AlbeNo.Server.SubsystemManagement
 			// receives an instance built from a non-class type. A null type makes this line throw
 			// a NullReferenceException instead.
 			if ( !vHostClass.IsClass )
-			{
-				ret = null;
 				throw new Exception( "Unable to instanciate cSubsystemSource in cSubsystemSource::FromHardCoding()!\nThe host class specified is not a class, and needs to be!" );
-			}
 
 			return ret;
 		}
@@ -309,9 +306,7 @@ namespace AlbeNo.Server.SubsystemManagement
 
 					// Opened read-only with shared read access, so other readers can open the file
 					// at the same time.
-					try { fi = new FileStream( pvSourceFile, FileMode.Open, FileAccess.Read, FileShare.Read, 1024 ); }
-					catch ( FileNotFoundException e )
-					{ throw e; }
+					fi = new FileStream( pvSourceFile, FileMode.Open, FileAccess.Read, FileShare.Read, 1024 );
 
 					// The buffer holds the whole file. The int cast below limits this to files
 					// shorter than int.MaxValue bytes.

@@ -54,7 +54,7 @@ namespace AlbeNo.Server.Network.TelnetClient
 		{
 			public static void AbsorbInput(cTCDescriptor d)
 			{
-				string svInput = (string) d.InputQueue.Dequeue();
+				d.InputQueue.Dequeue();
 			}
 
 			public static void NullTCRH(cTCDescriptor d)
