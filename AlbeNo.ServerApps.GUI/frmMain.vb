@@ -158,7 +158,7 @@ Public Class frmMain
     ''' field re-attaches OnStatusChange to the new object, and EstablishServerObject attaches the
     ''' subsystem manager events again.
     ''' </summary>
-    Private Sub mnuServer_Shutdown_Activate(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuServer_Stop.Activate
+    Private Sub mnuServer_Stop_Activate(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuServer_Stop.Activate
         pvServerApp.Stop()
 
         ' ** Destroy the server object and reinstantiate it
@@ -187,9 +187,9 @@ Public Class frmMain
     Private Sub mnuLog_Save_Activate(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuLog_Save.Activate
 
         If LogSaveDlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            Dim packetOut As IO.FileStream = CType(LogSaveDlg.OpenFile(), IO.FileStream)
-            packetOut.Write(Library.ToByteArray(txtLogDisplay.Text), 0, txtLogDisplay.Text.Length)
-            packetOut.Close()
+            Dim logFile As IO.FileStream = CType(LogSaveDlg.OpenFile(), IO.FileStream)
+            logFile.Write(Library.ToByteArray(txtLogDisplay.Text), 0, txtLogDisplay.Text.Length)
+            logFile.Close()
         End If
     End Sub
 

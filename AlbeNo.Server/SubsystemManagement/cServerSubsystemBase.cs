@@ -126,11 +126,11 @@ namespace AlbeNo.Server.SubsystemManagement
                 // Lists every loaded subsystem that declares a dependency on this one, by scanning
                 // the manager's loaded list.
                 ArrayList outCollection=new ArrayList();
-                cSubsystemReference[] subsystem = pvHost.SubsystemManager.LoadedSubsystems;
+                cSubsystemReference[] loaded = pvHost.SubsystemManager.LoadedSubsystems;
 
-                for (int ssCtr=0;ssCtr<subsystem.GetLength(0);ssCtr++)
-                    if (subsystem[ssCtr].Subsystem.HasDependency(CreateReference()))
-                        outCollection.Add( subsystem[ssCtr] );
+                for (int ssCtr=0;ssCtr<loaded.GetLength(0);ssCtr++)
+                    if (loaded[ssCtr].Subsystem.HasDependency(CreateReference()))
+                        outCollection.Add( loaded[ssCtr] );
 
                 return (cSubsystemReference[])outCollection.ToArray(typeof(cSubsystemReference));
             }

@@ -45,41 +45,41 @@ namespace AlbeNo.Server.SubsystemManagement
         {
             this.pvHost = vHost;
 
-		    RegistryKey aSubsystem;
-		   RegistryKey aSub2;
-		   RegistryKey aSub3;
-		   RegistryKey aSub4;
-		   RegistryKey aSS;
-		   RegistryKey aSSL;
+		    RegistryKey softwareKey;
+		   RegistryKey productKey;
+		   RegistryKey versionKey;
+		   RegistryKey configurationKey;
+		   RegistryKey managerKey;
+		   RegistryKey listKey;
 
 			// CreateSubKey opens the key or creates it if absent, so the first run on a machine
 			// builds an empty tree and an empty List.
-			aSubsystem = Registry.LocalMachine.CreateSubKey("Software");
-		    aSub2 =  aSubsystem.CreateSubKey(AssInfo.AssembyName);
+			softwareKey = Registry.LocalMachine.CreateSubKey("Software");
+		    productKey =  softwareKey.CreateSubKey(AssInfo.AssembyName);
 		    // The key is scoped to major.minor.patch, so each such version reads its own subsystem
 		    // list.
-		    aSub3 = aSub2.CreateSubKey(AssInfo.AssemblyVersion.ToString(3)); // e.g "0.2.1" - major, minor, patch - we don't need the release number or further granularity!
-		    aSub4 = aSub3.CreateSubKey("Configuration");
+		    versionKey = productKey.CreateSubKey(AssInfo.AssemblyVersion.ToString(3)); // e.g "0.2.1" - major, minor, patch - we don't need the release number or further granularity!
+		    configurationKey = versionKey.CreateSubKey("Configuration");
 
 		    // Load the Subsystem Manager Keys
 
-		    aSS = aSub4.CreateSubKey("SubsystemManager");
+		    managerKey = configurationKey.CreateSubKey("SubsystemManager");
 
-		    aSSL = aSS.CreateSubKey("List");
+		    listKey = managerKey.CreateSubKey("List");
 
 		    // Load them all and instanciate:
 
-		    for(int i = 0; i < aSSL.ValueCount; i++){
-				string sub_key_name;
+		    for(int i = 0; i < listKey.ValueCount; i++){
+				string value_name;
 
-			    sub_key_name = aSSL.GetValueNames()[i];
+			    value_name = listKey.GetValueNames()[i];
 
 			    // Each value under List is the source string for the subsystem whose name is the
 			    // value name.
-			    this.AddSubsystem(new cSubsystemReference(sub_key_name, (string)aSSL.GetValue(sub_key_name)));
+			    this.AddSubsystem(new cSubsystemReference(value_name, (string)listKey.GetValue(value_name)));
             }
 
-            foreach (RegistryKey aKey in new RegistryKey[] { aSSL, aSS, aSub4, aSub3, aSub2, aSubsystem })
+            foreach (RegistryKey aKey in new RegistryKey[] { listKey, managerKey, configurationKey, versionKey, productKey, softwareKey })
                 aKey.Close();
 
             // Add in the built-in subsystems

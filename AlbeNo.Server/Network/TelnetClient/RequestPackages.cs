@@ -14,16 +14,16 @@ namespace AlbeNo.Server.Network.TelnetClient
 			{
 				get
 				{
-                    System.Reflection.AssemblyName cAssTCMUD = AlbeNo.Core.AssInfo.ThisAssembly.GetName();	// AlbeNo.Core.MUD
+                    System.Reflection.AssemblyName cAssCoreMUD = AlbeNo.Core.AssInfo.ThisAssembly.GetName();	// AlbeNo.Core.MUD
                     System.Reflection.AssemblyName cAssSvrMUD = AssInfo.ThisAssembly.GetName();	// AlbeNo.Server.MUD
                     System.Reflection.AssemblyName cAssMainMUD = System.Reflection.Assembly.GetEntryAssembly().GetName();	// AlbeNo
                     string svMainMudVersion = "";
                     string svSvrMudVersion = "";
-                    string svTCMudVersion = "";
+                    string svCoreMudVersion = "";
 
                     svMainMudVersion = cAssMainMUD.Name + " \t\t" + cAssMainMUD.Version.ToString(4);
                     svSvrMudVersion = cAssSvrMUD.Name + " \t\t\t" + cAssSvrMUD.Version.ToString(4);
-                    svTCMudVersion = cAssTCMUD.Name + " \t\t\t\t" + cAssTCMUD.Version.ToString(4);
+                    svCoreMudVersion = cAssCoreMUD.Name + " \t\t\t\t" + cAssCoreMUD.Version.ToString(4);
                     
 					string asText = "";
 					asText = asText + "Welcome to...\n\r";
@@ -35,7 +35,7 @@ namespace AlbeNo.Server.Network.TelnetClient
 					asText = asText + "                                                                        \n\r";
 					asText = asText + "\t" + svMainMudVersion + "\n\r";
 					asText = asText + "\t" + svSvrMudVersion + "\n\r";
-					asText = asText + "\t" + svTCMudVersion + "\n\r";
+					asText = asText + "\t" + svCoreMudVersion + "\n\r";
 					asText = asText + "\t\t\t                                                             \n\r";
 					asText = asText + "                                                                        \n\r";
 					asText = asText + "Coded by Quillfox (Jane Sample)                                         \n\r";

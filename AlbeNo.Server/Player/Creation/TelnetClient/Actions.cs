@@ -7,7 +7,7 @@ using AlbeNo.Core.MUD.Interaction.Affects.Types.Character;
 namespace AlbeNo.Server.Player.Creation.TelnetClient
 {
 	/// <summary>
-	/// Summary description for cPCAction.
+	/// Summary description for Actions.
 	/// </summary>
 	public class Actions
 	{

@@ -6,7 +6,7 @@ using AlbeNo.Core.MUD.Entities.PC;
 namespace AlbeNo.Server.Player.Creation.TelnetClient
 {
 	/// <summary>
-	/// Summary description for cHandlers.
+	/// Summary description for Handlers.
 	/// </summary>
 	public class Handlers
 	{

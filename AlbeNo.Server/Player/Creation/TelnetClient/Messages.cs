@@ -7,7 +7,7 @@ using AlbeNo.Core.MUD.Entities.PC;
 namespace AlbeNo.Server.Player.Creation.TelnetClient
 {
 	/// <summary>
-	/// Summary description for cCreationMessages.
+	/// Summary description for Messages.
 	/// </summary>
 	public class Messages
 	{
@@ -203,16 +203,16 @@ namespace AlbeNo.Server.Player.Creation.TelnetClient
             }
             else if (vTopicName.Trim().ToLower().EndsWith("races"))
             {
-                string army = "";
+                string raceNames = "";
 
                 ret = "These are the character races available: \n\r\n\r";
 
                 foreach (cRaceRef race in 
                              DefaultRaces.RacesVisibleAtCreation)
-                    army += " \t " + race.Name + " \t ";
+                    raceNames += " \t " + race.Name + " \t ";
 
                 ret += new AlbeNo.Core.MUD.Text.TextGrid(
-                    army, "\n\r", 80).WrappedText.TrimEnd();
+                    raceNames, "\n\r", 80).WrappedText.TrimEnd();
 
                 ret += "\n\r";
                 return ret;
