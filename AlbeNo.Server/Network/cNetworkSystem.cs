@@ -119,7 +119,7 @@ namespace AlbeNo.Server.Network
                         svLogEntry, 
                         DateTime.Now, 
                         this, MethodInfo.GetCurrentMethod(), 
-                        ParentServer.LoggingSystem.CreateReference(), 
+                        CreateReference(), 
                         ELogEntryType.GenericNotification));
 
                     tcPlayerDescriptor.Socket.Close();

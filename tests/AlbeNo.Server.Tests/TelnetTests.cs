@@ -100,7 +100,7 @@ namespace AlbeNo.Server.Tests
 
 					Assert.Contains("Please re-enter your password", other.Ask("secret", "to verify it: "));
 				}
-				ServerHelper.WaitFor(() => Regex.Matches(s.Log, "CLOSE TELNET - 127.0.0.1:4000 from ").Count == 2, "both closes");
+				ServerHelper.WaitFor(() => Regex.Matches(s.Log, @"\[NETWORK\] \tCLOSE TELNET - 127.0.0.1:4000 from ").Count == 2, "both closes, tagged NETWORK");
 				Assert.Equal(2, Regex.Matches(s.Log, "OPEN TELNET - 127.0.0.1:4000 from ").Count);
 			}
 		}
